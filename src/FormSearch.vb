@@ -43,6 +43,24 @@ Partial Public Class FormSearch
     Private m_bDropListCountyCombo As Boolean = True
 #End Region 'MEMBERS
 
+#Region "HELP"
+    ''' <summary>
+    ''' Fills the Help tab, which only UTAH keeps.
+    ''' </summary>
+    Private Sub SET_HELP_TEXT()
+        Me.RichTextBox_HELP.Text = String.Join(ControlChars.NewLine, New String() { _
+            "A search needs a Ticket number, or a Completed and/or Work Date range.", _
+            "A range of more than one day needs at least one more search criteria.", _
+            String.Format("On the main server a range may span at most {0} days.", m_nMaxSearchDays), _
+            "A short Ticket number is padded with zeros to the center's length, after its leading letter (A if none).", _
+            "* and % are wildcards: a Ticket number holding either is searched as typed.", _
+            "Each check box has three states: checked finds tickets with the flag, clear finds tickets without it, grey finds either.", _
+            "The Output Columns tab selects the columns to display; Ticket Number and Revision always come first.", _
+            "SEARCH lists the tickets found; COUNT gives only their number.", _
+            "Reset Form sets every field back to its default value."})
+    End Sub
+#End Region 'HELP
+
     ''' <summary>
     ''' InitializeComponent must run before any control is used. Until then, every WithEvents
     ''' control field below is Nothing.
