@@ -8,7 +8,11 @@ Partial Public Class FormSearch : Inherits System.Windows.Forms.Form
 		' The bar is drawn only when more than one check box is visible and a position has been
 		' recorded. It is 4 pixels wide at x=0 and runs from y=3 to two pixels below that
 		' position.
-		If (m_nCheckBoxesVisible > 1) And (m_ptCheckBoxPosition.Y > 0) Then e.Graphics.DrawLine(New Pen(Color.Black, 4), 0, 3, 0, m_ptCheckBoxPosition.Y + 2)
+		If (m_nCheckBoxesVisible > 1) And (m_ptCheckBoxPosition.Y > 0) Then
+			Using pen As New Pen(Color.Black, 4)
+				e.Graphics.DrawLine(pen, 0, 3, 0, m_ptCheckBoxPosition.Y + 2)
+			End Using
+		End If
 	End Sub
 
 	Private Sub LinkLabel_Columns_Check_None_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel_Columns_Check_None.LinkClicked
