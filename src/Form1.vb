@@ -20,11 +20,11 @@ Public Class Form1 : Inherits System.Windows.Forms.Form
 	''' ticket query is not part of this program, so the list gets no rows.
 	''' </summary>
 	Private Sub MenuItemSearch_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItemSearch.Click
-		Dim a As New FormSearch
-		a.m_AppData = Me.m_AppData
-		a.m_SearchCriteria = Me.m_SearchCriteria
-		a.m_Form1 = Me
-		If (a.ShowDialog(Me) = Windows.Forms.DialogResult.OK) Then
+		Dim SearchForm As New FormSearch
+		SearchForm.m_AppData = Me.m_AppData
+		SearchForm.m_SearchCriteria = Me.m_SearchCriteria
+		SearchForm.m_Form1 = Me
+		If (SearchForm.ShowDialog(Me) = Windows.Forms.DialogResult.OK) Then
 			Me.ListViewTickets.BeginUpdate()
 			Me.ListViewTickets.Clear()
 			For Each COLUMN As CTicketColumn In m_SearchCriteria.m_COLUMNS
@@ -32,14 +32,14 @@ Public Class Form1 : Inherits System.Windows.Forms.Form
 			Next
 			Me.ListViewTickets.EndUpdate()
 		End If
-		a.Dispose() : a = Nothing
+		SearchForm.Dispose() : SearchForm = Nothing
 	End Sub
 
 	Private Sub MenuItemTable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-		Dim a As New FormShowDataSet
-		a.m_DATATABLE = m_AppData.m_DATASET.Tables(CType(sender, MenuItem).Text)
-		a.ShowDialog(Me)
-		a.Dispose() : a = Nothing
+		Dim TableForm As New FormShowDataSet
+		TableForm.m_DATATABLE = m_AppData.m_DATASET.Tables(CType(sender, MenuItem).Text)
+		TableForm.ShowDialog(Me)
+		TableForm.Dispose() : TableForm = Nothing
 	End Sub
 
 End Class

@@ -44,14 +44,14 @@ Partial Public Class FormSearch : Inherits System.Windows.Forms.Form
 	''' TextChanged, which refreshes the UI.
 	''' </summary>
 	Private Sub ButtonSelectMembers_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonSelectMembers.Click
-		Dim a As New FormSearchMembers
-		a.m_AppData = Me.m_AppData
-		a.m_szMembers = Me.txtMember.Text
-		If (a.ShowDialog(Me) = Windows.Forms.DialogResult.OK) Then
-			Me.txtMember.Text = a.m_szMembers
+		Dim MembersForm As New FormSearchMembers
+		MembersForm.m_AppData = Me.m_AppData
+		MembersForm.m_szMembers = Me.txtMember.Text
+		If (MembersForm.ShowDialog(Me) = Windows.Forms.DialogResult.OK) Then
+			Me.txtMember.Text = MembersForm.m_szMembers
 		End If
 		' A form shown with ShowDialog is not disposed when it closes, so it is released here.
-		a.Dispose() : a = Nothing
+		MembersForm.Dispose() : MembersForm = Nothing
 	End Sub
 
 	Private Sub ComboBox_Member_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBox_Member.SelectedIndexChanged

@@ -491,10 +491,10 @@ Partial Public Class FormSearch
         If Me.ComboBoxDatabase.SelectedIndex <= 0 Then
             Return
         End If
-        Dim sz As String = Me.ComboBoxDatabase.Text.Trim
+        Dim szDatabase As String = Me.ComboBoxDatabase.Text.Trim
         ' The year is taken after the first underscore. Integer.Parse throws if that text is not a
         ' number.
-        Dim nYear As Integer = Integer.Parse(sz.Substring(sz.IndexOf("_") + 1))
+        Dim nYear As Integer = Integer.Parse(szDatabase.Substring(szDatabase.IndexOf("_") + 1))
 
         ' If either end lies outside year N, the range becomes 1 January 00:00:00 to 31 December
         ' 23:59:59 of year N.

@@ -244,8 +244,8 @@ Partial Public Class FormSearch
         If (m_AppData.m_szCenterName.StartsWith("JULIE")) Or (m_AppData.m_szCenterName = "UTAH") Then
 
             list = m_AppData.GET_TICKET_LOOKUPS
-            For Each [look_up] As String In list
-                Me.ComboBoxLookup.Items.Add([look_up])
+            For Each szLookup As String In list
+                Me.ComboBoxLookup.Items.Add(szLookup)
             Next
         Else
             Me.LabelLookup.Visible = False
@@ -338,20 +338,20 @@ Partial Public Class FormSearch
         ' selection must handle both types.
         If m_bDropListCountyCombo Then
             Me.ComboBox_County.Items.Add("")
-            For Each szCounty As CCounty In list
-                Me.ComboBox_County.Items.Add(szCounty)
+            For Each County As CCounty In list
+                Me.ComboBox_County.Items.Add(County)
             Next
         Else
             Me.ComboBox_County.DropDownStyle = ComboBoxStyle.DropDown
-            For Each szCounty As CCounty In list
-                Me.ComboBox_County.Items.Add(szCounty.m_szCOUNTY)
+            For Each County As CCounty In list
+                Me.ComboBox_County.Items.Add(County.m_szCOUNTY)
             Next
         End If
 
 
         list = m_AppData.GET_CALLER_TYPES
-        For Each szCtype As CCallerType In list
-            Me.ComboBox_CallerType.Items.Add(szCtype)
+        For Each CallerType As CCallerType In list
+            Me.ComboBox_CallerType.Items.Add(CallerType)
         Next
 
         ' Every optional box is hidden and disabled first. The Select below then turns on only the
