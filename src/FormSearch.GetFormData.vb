@@ -204,8 +204,7 @@ Partial Public Class FormSearch
                     End If
                 End If
             Else
-                Dim ResponseType As CResponseType = Nothing
-                ResponseType = Me.ComboBoxResponse.SelectedItem
+                Dim ResponseType As CResponseType = Me.ComboBoxResponse.SelectedItem
                 SearchCriteria.m_szResponse = ResponseType.m_szAbbrev
             End If
         End If

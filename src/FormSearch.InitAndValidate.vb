@@ -3,15 +3,9 @@ Imports System.Text
 Partial Public Class FormSearch
     Inherits System.Windows.Forms.Form
 
-#Region " Windows Form Designer generated code "
-
-#End Region
-
-
     '----------------------------------------------------------------------------------
     Public Sub InitControlData()
         Dim criteria As TicketSearchCriteria = m_SearchCriteria
-        Dim COLUMNS As ArrayList
         Dim COLUMN As CTicketColumn
         Dim item As ListViewItem
         Dim RESPONSE As CResponseType
@@ -82,9 +76,8 @@ Partial Public Class FormSearch
             ComboBox_Operator.Enabled = False
         End If
 
-        Dim szCenter As String = m_AppData.m_szCenterName
         ' USAS, NCOC and NCOCC enter members as free text; other centers use the combo.
-        Select Case szCenter
+        Select Case m_AppData.m_szCenterName
             Case "USAS"
                 txtMember.Text = criteria.m_szMember
             Case "NCOC", "NCOCC"
@@ -271,10 +264,6 @@ Partial Public Class FormSearch
             Case 1
                 CheckBoxPreMarked.CheckState = CheckState.Checked
         End Select
-
-        '-------------------------------------------------------------------
-        'Get teh available columns
-        COLUMNS = m_AppData.GET_TICKET_COLUMNS()
 
         ' Each item's Tag must hold a CTicketColumn. An item is ticked only when the criteria
         ' already contain its column.

@@ -10,10 +10,10 @@ Partial Public Class FormSearch
                 Me.Label_Header.Text = String.Format("{0}  Maximum number of days per search is {1}", Me.Label_Header.Text, Me.m_nMaxSearchDays)
 
             Case AppData.SearchDataSource.LongTermServer
-                Me.Text = String.Format("TICKET SEARCH   [Long-Term Server]")
+                Me.Text = "TICKET SEARCH   [Long-Term Server]"
 
             Case AppData.SearchDataSource.ArchiveFile
-                Me.Text = String.Format("TICKET SEARCH   [Archive File]")
+                Me.Text = "TICKET SEARCH   [Archive File]"
         End Select
 
         ' This must run before InitControls, which reads m_bDropListCountyCombo to choose how the
@@ -53,8 +53,6 @@ Partial Public Class FormSearch
                 Me.CheckBoxLinkResponseToMember.Visible = False
             End If
         End If
-
-        Return
     End Sub
     Private Sub InitControls()
         Dim dc As CTicketColumn
@@ -221,10 +219,9 @@ Partial Public Class FormSearch
             ' X_2010 yields 2010. With no underscore the whole name is parsed. A suffix that is
             ' not a whole number makes Integer.Parse throw, and the form load stops.
             For Each dbname As String In m_AppData.m_LTS_DATABASES
-                Dim lts_db_name As String = dbname
-                Dim si_year As String = lts_db_name.Substring(lts_db_name.IndexOf("_") + 1)
+                Dim si_year As String = dbname.Substring(dbname.IndexOf("_") + 1)
                 If Integer.Parse(si_year) >= dblimit_year Then
-                    ComboBoxDatabase.Items.Add(lts_db_name)
+                    ComboBoxDatabase.Items.Add(dbname)
                 End If
             Next
 
